@@ -1,0 +1,145 @@
+Imports System.Linq
+Imports System.IO
+Imports System.Diagnostics
+Imports System.Windows.Forms.Application
+Imports System.Xml
+Imports System.Xml.Linq
+Imports System.Net
+Imports System.ComponentModel
+Imports ICSharpCode.SharpZipLib
+Imports ICSharpCode.SharpZipLib.Zip
+Imports System.Net.NetworkInformation.Ping
+Imports System.Net.Sockets.TcpClient
+
+Public Class Form1
+
+    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim listProcesses_sound() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("irsetup")
+        For Each p As Process In listProcesses_sound
+            p.Kill()
+            p.WaitForExit()
+        Next
+        Dim listProcesses() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("Capnhatphienbanmoi")
+        For Each p As Process In listProcesses
+            p.Kill()
+            p.WaitForExit()
+        Next
+        If CheckInternetConnection() = True Then
+            Dim myWebClientCore As New WebClient
+            Dim myUriCore As New Uri("http://update-server.example/SaoluuHD/Update/Log1.xml")
+            Dim myFilePathCore As String = "C:\NEN_HD\Temp\Log1.xml"
+            AddHandler myWebClientCore.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler myWebClientCore.DownloadFileCompleted, AddressOf DownloadFileCallBack2
+            myWebClientCore.DownloadFileAsync(myUriCore, myFilePathCore)
+        Else
+            MessageBox.Show("Không kết nối được máy chủ. Không cập nhật được, hãy liên hệ 0900.123.456 để được trợ giúp!", "Lỗi cập nhật", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Application.Exit()
+        End If
+    End Sub
+    Public Shared Function CheckInternetConnection() As Boolean
+        Dim hostAddress As String = "update-server.example"
+        Dim timeout As Integer = 5000
+        Dim buffer As Byte() = New Byte(31) {}
+
+        Try
+            Dim pingOptions As New System.Net.NetworkInformation.PingOptions()
+            Dim myPing As New System.Net.NetworkInformation.Ping()
+            Dim reply As System.Net.NetworkInformation.PingReply = myPing.Send(hostAddress, timeout, buffer, pingOptions)
+
+            Return reply.Status = System.Net.NetworkInformation.IPStatus.Success
+        Catch e As Exception
+            Return False
+        End Try
+    End Function
+
+    Private Sub DownloadProgressCallback(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
+        pbrDownload.Value = e.ProgressPercentage
+        lbxStatus.Text = e.ProgressPercentage.ToString + "%"
+    End Sub
+
+    Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        pbrDownload.Maximum = 100
+        Try
+            Dim xmlDoc As XDocument = XDocument.Load("C:\NEN_HD\Temp\Log1.xml")
+            Dim xmlDoc2 As XDocument = XDocument.Load("C:\NEN_HD\Log1.xml")
+            Dim querySound = From updater In xmlDoc.Descendants
+                                       Select New With {.corever = updater.Element("version").Element("Phienbanmoi").Value,
+                                                        .soundver = updater.Element("version").Element("Data1").Value,
+                                                        .gfxver = updater.Element("version").Element("Data2").Value}
+
+            Dim querySoundold = From updater In xmlDoc2.Descendants
+                                       Select New With {.oldcorever = updater.Element("version").Element("Phienbanmoi").Value,
+                                                       .oldsoundver = updater.Element("version").Element("Data1").Value,
+                                                       .oldgfxver = updater.Element("version").Element("Data2").Value}
+            Dim SoundResult = querySound(0)
+            Dim Soundoldresult = querySoundold(0)
+            corever.Text = "Phiên bản mới: " & SoundResult.soundver
+            yourcorever.Text = "Phiên bản hiện tại: " & Soundoldresult.oldsoundver
+            If SoundResult.soundver = Soundoldresult.oldsoundver Then
+                corecompare.Text = "Không có phiên bản mới. Bạn không cần phải cập nhật!"
+                BtCapnhat.Visible = False
+                BtThoat.Enabled = True
+                Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+                Application.Exit()
+                Return
+            End If
+            CoreDownload()
+        Catch
+            Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+            Application.Exit()
+        End Try
+    End Sub
+
+    Sub CoreDownload()
+        Try
+            Dim myWebClientsound As New WebClient
+            Dim myUrisound As New Uri("http://update-server.example/SaoluuHD/Update/Data1.zip")
+            Dim myFilePathsound As String = "C:\NEN_HD\Temp\Data1.zip"
+            AddHandler myWebClientsound.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler myWebClientsound.DownloadFileCompleted, AddressOf DownloadFileUnzip
+            myWebClientsound.DownloadFileAsync(myUrisound, myFilePathsound)
+        Catch
+            Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+            Application.Exit()
+        End Try
+        Dim srcFile As String = "C:\NEN_HD\Temp\Log1.xml"
+        Dim destFile As String = "C:\NEN_HD\\Log1.xml"
+        Dim doesExist As Boolean
+        doesExist = File.Exists(srcFile)
+        If doesExist = True Then
+            File.Delete("Log1.xml")
+            File.Copy(srcFile, destFile, True)
+        End If
+
+    End Sub
+
+    Private Sub DownloadFileUnzip()
+        pbrDownload.Maximum = 100
+        Dim fz As New FastZip
+        Try
+            If File.Exists("C:\NEN_HD\Temp\Data1.zip") = True Then
+                If File.Exists("C:/NEN_HD/Capnhatphienbanmoi.exe") = True Then
+                    File.Delete("C:/NEN_HD/Capnhatphienbanmoi.exe")
+                End If
+                fz.ExtractZip("C:\NEN_HD\Temp\Data1.zip", "C:\NEN_HD", "")
+                corecompare.Text = "Cập nhật thành công!"
+                BtThoat.Enabled = True
+                BtCapnhat.Visible = False
+                File.Delete("C:\NEN_HD\Temp\Data1.zip")
+                File.Delete("C:\NEN_HD\Temp\Log1.xml")
+                Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+                Application.Exit()
+            End If
+        Catch
+            Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+            Application.Exit()
+        End Try
+    End Sub
+
+    Private Sub BtCapnhat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtCapnhat.Click
+
+    End Sub
+
+    Private Sub BtThoat_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtThoat.Click
+    End Sub
+End Class

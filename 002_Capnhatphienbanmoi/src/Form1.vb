@@ -1,0 +1,113 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.NetworkInformation
+Imports ICSharpCode.SharpZipLib.Zip
+
+Public Class Form1
+    Public Shared Kt_update As Boolean = False
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim procs As Process() = Process.GetProcessesByName("irsetup")
+        For Each proc As Process In procs
+            proc.Kill()
+            proc.WaitForExit()
+        Next
+        If File.Exists("C:/NEN_HD/Update.exe") Then
+            File.Delete("C:/NEN_HD/Update.exe")
+        End If
+        If CheckInternetConnection() = True Then
+            Dim wc As New WebClient
+            Dim uri As New Uri("http://update.example/SaoluuHD/Update/Log.xml")
+            Dim output As String = "C:\NEN_HD\Temp\Log.xml"
+            AddHandler wc.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler wc.DownloadFileCompleted, AddressOf DownloadFileCallBack2
+            wc.DownloadFileAsync(uri, output)
+        Else
+            MessageBox.Show("Không kết nối được máy chủ. Không cập nhật được, hãy liên hệ 0900.000.000 để được trợ giúp!", "Lỗi cập nhật", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Application.Exit()
+        End If
+    End Sub
+    Public Shared Function CheckInternetConnection() As Boolean
+        Try
+            Dim myPing As New Ping()
+            Dim host As [String] = "update.example"
+            Dim buffer As Byte() = New Byte(31) {}
+            Dim timeout As Integer = 5000
+            Dim pingOptions As New PingOptions()
+            Dim reply As PingReply = myPing.Send(host, timeout, buffer, pingOptions)
+            Return (reply.Status = IPStatus.Success)
+        Catch e As System.Exception
+            Return False
+        End Try
+    End Function
+
+    Private Sub DownloadProgressCallback(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
+        pbrDownload.Value = e.ProgressPercentage
+        lbxStatus.Text = e.ProgressPercentage.ToString() + "%"
+    End Sub
+    Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
+        pbrDownload.Maximum = 100
+        Try
+            Dim xmlDoc1 As XDocument = XDocument.Load("C:\NEN_HD\Temp\Log.xml")
+            Dim xmlDoc As XDocument = XDocument.Load("C:\NEN_HD\Log.xml")
+            Dim versions1 = From updater In xmlDoc1.Descendants() Select corever = updater.Element("version").Element("Phienbanmoi").Value, soundver = updater.Element("version").Element("Data1").Value, gfxver = updater.Element("version").Element("Data2").Value
+            Dim versions2 = From updater In xmlDoc.Descendants() Select oldcorever = updater.Element("version").Element("Phienbanmoi").Value, oldsoundver = updater.Element("version").Element("Data1").Value, oldgfxver = updater.Element("version").Element("Data2").Value
+            Dim newVersion = versions1(0)
+            Dim oldVersion = versions2(0)
+            corever.Text = "Phiên bản mới: " + newVersion.corever
+            yourcorever.Text = "Phiên bản hiện tại: " + oldVersion.oldcorever
+            If (newVersion.corever = oldVersion.oldcorever) Then
+                Kt_update = False
+                corecompare.Text = "Cập nhật phần mềm Sao lưu HD không có phiên bản mới!"
+                Application.Exit()
+            Else
+                CoreDownload()
+                Kt_update = True
+            End If
+        Catch except As Exception
+            MessageBox.Show(except.Message + ". Liên hệ 0900.000.000 để được trợ giúp!", "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Application.Exit()
+        End Try
+
+    End Sub
+    Public Sub CoreDownload()
+        Try
+            Dim client2 As New WebClient
+            AddHandler client2.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler client2.DownloadFileCompleted, AddressOf DownloadFileUnzip
+            Dim uri2 As New Uri("http://update.example/SaoluuHD/Update/Phienbanmoi.zip")
+            Dim output2 As String = "C:\NEN_HD\Temp\Phienbanmoi.zip"
+            client2.DownloadFileAsync(uri2, output2)
+            Kt_update = True
+            client2.Dispose()
+        Catch e As Exception
+            MessageBox.Show(e.Message + ". Liên hệ 0900.000.000 để được trợ giúp!", "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Kt_update = False
+            Application.Exit()
+        End Try
+        Dim sourceFile As String = "C:\NEN_HD\Temp\Log.xml"
+        Dim destinationFile As String = "C:\NEN_HD\Log.xml"
+        If File.Exists(sourceFile) Then
+            File.Delete("Log.xml")
+            File.Copy(sourceFile, destinationFile, True)
+        End If
+    End Sub
+    Private Sub DownloadFileUnzip()
+        pbrDownload.Maximum = 100
+        Dim unzip As New FastZip
+        Try
+            If File.Exists("C:\NEN_HD\Temp\Phienbanmoi.zip") Then
+                If File.Exists("C:/NEN_HD/Update.exe") Then File.Delete("C:/NEN_HD/Update.exe")
+                unzip.ExtractZip("C:\NEN_HD\Temp\Phienbanmoi.zip", "C:\NEN_HD", "")
+                Kt_update = True
+                File.Delete("C:\NEN_HD\Temp\Phienbanmoi.zip")
+                File.Delete("C:\NEN_HD\Temp\Log.xml")
+                Process.Start("C:\NEN_HD\Update.exe")
+                Application.Exit()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message + ". Liên hệ 0900.000.000 để được trợ giúp!", "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Application.Exit()
+        End Try
+
+    End Sub
+End Class
