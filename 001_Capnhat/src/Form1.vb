@@ -26,8 +26,8 @@ Public Class Form1
         Next
         If CheckInternetConnection() = True Then
             Dim myWebClientCore As New WebClient
-            Dim myUriCore As New Uri("http://update-server.example/SaoluuHD/Update/Log1.xml")
-            Dim myFilePathCore As String = "C:\NEN_HD\Temp\Log1.xml"
+            Dim myUriCore As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Log1.xml")
+            Dim myFilePathCore As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
             AddHandler myWebClientCore.DownloadProgressChanged, AddressOf DownloadProgressCallback
             AddHandler myWebClientCore.DownloadFileCompleted, AddressOf DownloadFileCallBack2
             myWebClientCore.DownloadFileAsync(myUriCore, myFilePathCore)
@@ -37,7 +37,7 @@ Public Class Form1
         End If
     End Sub
     Public Shared Function CheckInternetConnection() As Boolean
-        Dim hostAddress As String = "update-server.example"
+        Dim hostAddress As String = My.Settings.Maychu
         Dim timeout As Integer = 5000
         Dim buffer As Byte() = New Byte(31) {}
 
@@ -60,8 +60,8 @@ Public Class Form1
     Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Try
-            Dim xmlDoc As XDocument = XDocument.Load("C:\NEN_HD\Temp\Log1.xml")
-            Dim xmlDoc2 As XDocument = XDocument.Load("C:\NEN_HD\Log1.xml")
+            Dim xmlDoc As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml"))
+            Dim xmlDoc2 As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Log1.xml"))
             Dim querySound = From updater In xmlDoc.Descendants
                                        Select New With {.corever = updater.Element("version").Element("Phienbanmoi").Value,
                                                         .soundver = updater.Element("version").Element("Data1").Value,
@@ -79,13 +79,13 @@ Public Class Form1
                 corecompare.Text = "Không có phiên bản mới. Bạn không cần phải cập nhật!"
                 BtCapnhat.Visible = False
                 BtThoat.Enabled = True
-                Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+                Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
                 Application.Exit()
                 Return
             End If
             CoreDownload()
         Catch
-            Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+            Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
             Application.Exit()
         End Try
     End Sub
@@ -93,17 +93,17 @@ Public Class Form1
     Sub CoreDownload()
         Try
             Dim myWebClientsound As New WebClient
-            Dim myUrisound As New Uri("http://update-server.example/SaoluuHD/Update/Data1.zip")
-            Dim myFilePathsound As String = "C:\NEN_HD\Temp\Data1.zip"
+            Dim myUrisound As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Data1.zip")
+            Dim myFilePathsound As String = Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip")
             AddHandler myWebClientsound.DownloadProgressChanged, AddressOf DownloadProgressCallback
             AddHandler myWebClientsound.DownloadFileCompleted, AddressOf DownloadFileUnzip
             myWebClientsound.DownloadFileAsync(myUrisound, myFilePathsound)
         Catch
-            Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+            Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
             Application.Exit()
         End Try
-        Dim srcFile As String = "C:\NEN_HD\Temp\Log1.xml"
-        Dim destFile As String = "C:\NEN_HD\\Log1.xml"
+        Dim srcFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
+        Dim destFile As String = Path.Combine(My.Settings.Thumuc, "Log1.xml")
         Dim doesExist As Boolean
         doesExist = File.Exists(srcFile)
         If doesExist = True Then
@@ -117,21 +117,21 @@ Public Class Form1
         pbrDownload.Maximum = 100
         Dim fz As New FastZip
         Try
-            If File.Exists("C:\NEN_HD\Temp\Data1.zip") = True Then
-                If File.Exists("C:/NEN_HD/Capnhatphienbanmoi.exe") = True Then
-                    File.Delete("C:/NEN_HD/Capnhatphienbanmoi.exe")
+            If File.Exists(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip")) = True Then
+                If File.Exists(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe")) = True Then
+                    File.Delete(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
                 End If
-                fz.ExtractZip("C:\NEN_HD\Temp\Data1.zip", "C:\NEN_HD", "")
+                fz.ExtractZip(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip"), My.Settings.Thumuc, "")
                 corecompare.Text = "Cập nhật thành công!"
                 BtThoat.Enabled = True
                 BtCapnhat.Visible = False
-                File.Delete("C:\NEN_HD\Temp\Data1.zip")
-                File.Delete("C:\NEN_HD\Temp\Log1.xml")
-                Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+                File.Delete(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip"))
+                File.Delete(Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml"))
+                Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
                 Application.Exit()
             End If
         Catch
-            Process.Start("C:\NEN_HD\Capnhatphienbanmoi.exe")
+            Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
             Application.Exit()
         End Try
     End Sub

@@ -11,13 +11,13 @@ Public Class Form1
             proc.Kill()
             proc.WaitForExit()
         Next
-        If File.Exists("C:/NEN_HD/Update.exe") Then
-            File.Delete("C:/NEN_HD/Update.exe")
+        If File.Exists(Path.Combine(My.Settings.Thumuc, "Update.exe")) Then
+            File.Delete(Path.Combine(My.Settings.Thumuc, "Update.exe"))
         End If
         If CheckInternetConnection() = True Then
             Dim wc As New WebClient
-            Dim uri As New Uri("http://update.example/SaoluuHD/Update/Log.xml")
-            Dim output As String = "C:\NEN_HD\Temp\Log.xml"
+            Dim uri As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Log.xml")
+            Dim output As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml")
             AddHandler wc.DownloadProgressChanged, AddressOf DownloadProgressCallback
             AddHandler wc.DownloadFileCompleted, AddressOf DownloadFileCallBack2
             wc.DownloadFileAsync(uri, output)
@@ -29,7 +29,7 @@ Public Class Form1
     Public Shared Function CheckInternetConnection() As Boolean
         Try
             Dim myPing As New Ping()
-            Dim host As [String] = "update.example"
+            Dim host As [String] = My.Settings.Maychu
             Dim buffer As Byte() = New Byte(31) {}
             Dim timeout As Integer = 5000
             Dim pingOptions As New PingOptions()
@@ -47,8 +47,8 @@ Public Class Form1
     Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Try
-            Dim xmlDoc1 As XDocument = XDocument.Load("C:\NEN_HD\Temp\Log.xml")
-            Dim xmlDoc As XDocument = XDocument.Load("C:\NEN_HD\Log.xml")
+            Dim xmlDoc1 As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml"))
+            Dim xmlDoc As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Log.xml"))
             Dim versions1 = From updater In xmlDoc1.Descendants() Select corever = updater.Element("version").Element("Phienbanmoi").Value, soundver = updater.Element("version").Element("Data1").Value, gfxver = updater.Element("version").Element("Data2").Value
             Dim versions2 = From updater In xmlDoc.Descendants() Select oldcorever = updater.Element("version").Element("Phienbanmoi").Value, oldsoundver = updater.Element("version").Element("Data1").Value, oldgfxver = updater.Element("version").Element("Data2").Value
             Dim newVersion = versions1(0)
@@ -74,8 +74,8 @@ Public Class Form1
             Dim client2 As New WebClient
             AddHandler client2.DownloadProgressChanged, AddressOf DownloadProgressCallback
             AddHandler client2.DownloadFileCompleted, AddressOf DownloadFileUnzip
-            Dim uri2 As New Uri("http://update.example/SaoluuHD/Update/Phienbanmoi.zip")
-            Dim output2 As String = "C:\NEN_HD\Temp\Phienbanmoi.zip"
+            Dim uri2 As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Phienbanmoi.zip")
+            Dim output2 As String = Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip")
             client2.DownloadFileAsync(uri2, output2)
             Kt_update = True
             client2.Dispose()
@@ -84,8 +84,8 @@ Public Class Form1
             Kt_update = False
             Application.Exit()
         End Try
-        Dim sourceFile As String = "C:\NEN_HD\Temp\Log.xml"
-        Dim destinationFile As String = "C:\NEN_HD\Log.xml"
+        Dim sourceFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml")
+        Dim destinationFile As String = Path.Combine(My.Settings.Thumuc, "Log.xml")
         If File.Exists(sourceFile) Then
             File.Delete("Log.xml")
             File.Copy(sourceFile, destinationFile, True)
@@ -95,13 +95,13 @@ Public Class Form1
         pbrDownload.Maximum = 100
         Dim unzip As New FastZip
         Try
-            If File.Exists("C:\NEN_HD\Temp\Phienbanmoi.zip") Then
-                If File.Exists("C:/NEN_HD/Update.exe") Then File.Delete("C:/NEN_HD/Update.exe")
-                unzip.ExtractZip("C:\NEN_HD\Temp\Phienbanmoi.zip", "C:\NEN_HD", "")
+            If File.Exists(Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip")) Then
+                If File.Exists(Path.Combine(My.Settings.Thumuc, "Update.exe")) Then File.Delete(Path.Combine(My.Settings.Thumuc, "Update.exe"))
+                unzip.ExtractZip(Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip"), My.Settings.Thumuc, "")
                 Kt_update = True
-                File.Delete("C:\NEN_HD\Temp\Phienbanmoi.zip")
-                File.Delete("C:\NEN_HD\Temp\Log.xml")
-                Process.Start("C:\NEN_HD\Update.exe")
+                File.Delete(Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip"))
+                File.Delete(Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml"))
+                Process.Start(Path.Combine(My.Settings.Thumuc, "Update.exe"))
                 Application.Exit()
             End If
         Catch ex As Exception

@@ -43,6 +43,24 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("update.example")>  _
+        Public ReadOnly Property Maychu() As String
+            Get
+                Return CType(Me("Maychu"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("C:\NEN_HD")>  _
+        Public ReadOnly Property Thumuc() As String
+            Get
+                Return CType(Me("Thumuc"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
