@@ -25,11 +25,11 @@ trap 'kill $server ${xvfb:-} 2>/dev/null' EXIT
 until (exec 3<>/dev/tcp/127.0.0.1/80) 2>/dev/null; do kill -0 $server && sleep 0.2; done
 if [ -z "${DISPLAY:-}" ]; then
   rm -f "$work/display"
-  Xvfb -displayfd 3 -screen 0 1024x768x24 3>"$work/display" 2>/dev/null &
+  Xvfb -displayfd 3 -noreset -screen 0 1024x768x24 3>"$work/display" 2>/dev/null &
   xvfb=$!
   until [ -s "$work/display" ]; do sleep 0.2; done
   export DISPLAY=:$(cat "$work/display")
 fi
-mono "$work/$exe"
+(cd "$work" && mono "$work/$exe")
 while pgrep -f "^[^ ]*mono[^ ]* $work/" >/dev/null; do sleep 0.5; done
 cat "$work/server.log"
