@@ -22,7 +22,7 @@ product_folder "$work"
 stubs/update-server.sh "$work" >/dev/null 2>"$work/server.log" &
 server=$!
 trap 'kill $server ${xvfb:-} 2>/dev/null' EXIT
-until (exec 3<>/dev/tcp/127.0.0.1/80) 2>/dev/null; do kill -0 $server && sleep 0.2; done
+until (exec 3<>/dev/tcp/127.0.0.1/80) 2>/dev/null; do kill -0 $server; sleep 0.2; done
 if [ -z "${DISPLAY:-}" ]; then
   rm -f "$work/display"
   Xvfb -displayfd 3 -noreset -screen 0 1024x768x24 3>"$work/display" 2>/dev/null &
