@@ -10,6 +10,7 @@ Public Class UpdateJobs
     Implements IClassFixture(Of Stands)
 
     Private Const ErrorBox = "^L.*i c.*p nh.*t$"
+    Private Const Notice = "^Th.*ng b.*o$"
     Private ReadOnly s As Stands
 
     Public Sub New(stands As Stands)
@@ -19,6 +20,18 @@ Public Class UpdateJobs
     Private Function InFolder(ParamArray parts As String()) As String
         Return Path.Combine({s.Folder}.Concat(parts).ToArray())
     End Function
+
+    ''' <summary>Runs test while the server has file missing, or cut to its first half, and puts it back after.</summary>
+    Private Sub Spoiled(file As String, cut As Boolean, test As Action)
+        Dim served = Path.Combine(s.Work, "server", "SaoluuHD", "Update", file)
+        Dim whole = IO.File.ReadAllBytes(served)
+        Try
+            If cut Then IO.File.WriteAllBytes(served, whole.Take(whole.Length \ 2).ToArray()) Else IO.File.Delete(served)
+            test()
+        Finally
+            IO.File.WriteAllBytes(served, whole)
+        End Try
+    End Sub
 
     <Fact>
     Public Sub Capnhat_ends_irsetup_and_Capnhatphienbanmoi()
@@ -63,6 +76,21 @@ Public Class UpdateJobs
         Assert.False(File.Exists(InFolder("Temp", "Log1.xml")))
     End Sub
 
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Capnhat_failed_Data1_keeps_Log1_and_Capnhatphienbanmoi_and_hands_over(cut As Boolean)
+        Spoiled("Data1.zip", cut,
+            Sub()
+                s.LayOut()
+                s.Version("Log.xml", "2.0", "1.0")
+                Assert.True(s.RunAll("Capnhat/Capnhat.exe"))
+                Assert.Equal({"Log1.xml", "Data1.zip", "Log.xml"}, s.Requests())
+                Assert.True(File.Exists(InFolder("Capnhatphienbanmoi.exe")))
+                Assert.Contains("<Data1>1.0</Data1>", File.ReadAllText(InFolder("Log1.xml")))
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub Capnhat_without_Log1_in_folder_still_starts_Capnhatphienbanmoi()
         s.LayOut()
@@ -104,11 +132,24 @@ Public Class UpdateJobs
     End Sub
 
     <Fact>
+    Public Sub Capnhatphienbanmoi_failed_download_keeps_Log_and_shows_notice()
+        Spoiled("Phienbanmoi.zip", False,
+            Sub()
+                s.LayOut()
+                s.Version("Log1.xml", "1.0", "2.0")
+                Dim p = s.Run("NEN_HD/Capnhatphienbanmoi.exe")
+                Assert.True(s.CloseBox(Notice))
+                Assert.True(p.WaitForExit(10000))
+                Assert.Contains("<Phienbanmoi>1.0</Phienbanmoi>", File.ReadAllText(InFolder("Log.xml")))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Capnhatphienbanmoi_without_Log_in_folder_shows_notice_and_ends_when_closed()
         s.LayOut()
         File.Delete(InFolder("Log.xml"))
         Dim p = s.Run("NEN_HD/Capnhatphienbanmoi.exe")
-        Assert.True(s.CloseBox("^Th.*ng b.*o$"))
+        Assert.True(s.CloseBox(Notice))
         Assert.True(p.WaitForExit(10000))
     End Sub
 End Class

@@ -43,10 +43,11 @@ Public Class Form1
 
         Try
             Dim pingOptions As New System.Net.NetworkInformation.PingOptions()
-            Dim myPing As New System.Net.NetworkInformation.Ping()
-            Dim reply As System.Net.NetworkInformation.PingReply = myPing.Send(hostAddress, timeout, buffer, pingOptions)
+            Using myPing As New System.Net.NetworkInformation.Ping()
+                Dim reply As System.Net.NetworkInformation.PingReply = myPing.Send(hostAddress, timeout, buffer, pingOptions)
 
-            Return reply.Status = System.Net.NetworkInformation.IPStatus.Success
+                Return reply.Status = System.Net.NetworkInformation.IPStatus.Success
+            End Using
         Catch e As Exception
             Return False
         End Try
@@ -102,26 +103,30 @@ Public Class Form1
             Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
             Application.Exit()
         End Try
-        Dim srcFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
-        Dim destFile As String = Path.Combine(My.Settings.Thumuc, "Log1.xml")
-        Dim doesExist As Boolean
-        doesExist = File.Exists(srcFile)
-        If doesExist = True Then
-            File.Delete("Log1.xml")
-            File.Copy(srcFile, destFile, True)
-        End If
 
     End Sub
 
-    Private Sub DownloadFileUnzip()
+    Private Sub DownloadFileUnzip(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Dim fz As New FastZip
         Try
+            If e.Error IsNot Nothing Then Throw e.Error
             If File.Exists(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip")) = True Then
+                Using zf As New ZipFile(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip"))
+                    If Not zf.TestArchive(True) Then Throw New ZipException("Data1.zip")
+                End Using
                 If File.Exists(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe")) = True Then
                     File.Delete(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
                 End If
                 fz.ExtractZip(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip"), My.Settings.Thumuc, "")
+                Dim srcFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
+                Dim destFile As String = Path.Combine(My.Settings.Thumuc, "Log1.xml")
+                Dim doesExist As Boolean
+                doesExist = File.Exists(srcFile)
+                If doesExist = True Then
+                    File.Delete("Log1.xml")
+                    File.Copy(srcFile, destFile, True)
+                End If
                 corecompare.Text = "Cập nhật thành công!"
                 BtThoat.Enabled = True
                 BtCapnhat.Visible = False

@@ -28,13 +28,14 @@ Public Class Form1
     End Sub
     Public Shared Function CheckInternetConnection() As Boolean
         Try
-            Dim myPing As New Ping()
-            Dim host As [String] = My.Settings.Maychu
-            Dim buffer As Byte() = New Byte(31) {}
-            Dim timeout As Integer = 5000
-            Dim pingOptions As New PingOptions()
-            Dim reply As PingReply = myPing.Send(host, timeout, buffer, pingOptions)
-            Return (reply.Status = IPStatus.Success)
+            Using myPing As New Ping()
+                Dim host As [String] = My.Settings.Maychu
+                Dim buffer As Byte() = New Byte(31) {}
+                Dim timeout As Integer = 5000
+                Dim pingOptions As New PingOptions()
+                Dim reply As PingReply = myPing.Send(host, timeout, buffer, pingOptions)
+                Return (reply.Status = IPStatus.Success)
+            End Using
         Catch e As System.Exception
             Return False
         End Try
@@ -84,20 +85,21 @@ Public Class Form1
             Kt_update = False
             Application.Exit()
         End Try
-        Dim sourceFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml")
-        Dim destinationFile As String = Path.Combine(My.Settings.Thumuc, "Log.xml")
-        If File.Exists(sourceFile) Then
-            File.Delete("Log.xml")
-            File.Copy(sourceFile, destinationFile, True)
-        End If
     End Sub
-    Private Sub DownloadFileUnzip()
+    Private Sub DownloadFileUnzip(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Dim unzip As New FastZip
         Try
+            If e.Error IsNot Nothing Then Throw e.Error
             If File.Exists(Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip")) Then
                 If File.Exists(Path.Combine(My.Settings.Thumuc, "Update.exe")) Then File.Delete(Path.Combine(My.Settings.Thumuc, "Update.exe"))
                 unzip.ExtractZip(Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip"), My.Settings.Thumuc, "")
+                Dim sourceFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml")
+                Dim destinationFile As String = Path.Combine(My.Settings.Thumuc, "Log.xml")
+                If File.Exists(sourceFile) Then
+                    File.Delete("Log.xml")
+                    File.Copy(sourceFile, destinationFile, True)
+                End If
                 Kt_update = True
                 File.Delete(Path.Combine(My.Settings.Thumuc, "Temp", "Phienbanmoi.zip"))
                 File.Delete(Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml"))
