@@ -28,11 +28,12 @@ Public Class Form1
     End Sub
     Public Shared Function CheckInternetConnection() As Boolean
         Try
-            Using myPing As New Ping()
-                Dim host As [String] = My.Settings.Maychu
-                Dim buffer As Byte() = New Byte(31) {}
-                Dim timeout As Integer = 5000
-                Dim pingOptions As New PingOptions()
+            Dim myPing As New Ping()
+            Dim host As [String] = My.Settings.Maychu
+            Dim buffer As Byte() = New Byte(31) {}
+            Dim timeout As Integer = 5000
+            Dim pingOptions As New PingOptions()
+            Using myPing
                 Dim reply As PingReply = myPing.Send(host, timeout, buffer, pingOptions)
                 Return (reply.Status = IPStatus.Success)
             End Using
