@@ -61,22 +61,22 @@ Public Class Form1
     Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Try
-            Dim xmlDoc As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml"))
-            Dim xmlDoc2 As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Log1.xml"))
-            Dim querySound = From updater In xmlDoc.Descendants
-                                       Select New With {.corever = updater.Element("version").Element("Phienbanmoi").Value,
-                                                        .soundver = updater.Element("version").Element("Data1").Value,
-                                                        .gfxver = updater.Element("version").Element("Data2").Value}
+            Dim newLog As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml"))
+            Dim oldLog As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Log1.xml"))
+            Dim newVersions = From updater In newLog.Descendants
+                                       Select New With {.Phienbanmoi = updater.Element("version").Element("Phienbanmoi").Value,
+                                                        .Data1 = updater.Element("version").Element("Data1").Value,
+                                                        .Data2 = updater.Element("version").Element("Data2").Value}
 
-            Dim querySoundold = From updater In xmlDoc2.Descendants
-                                       Select New With {.oldcorever = updater.Element("version").Element("Phienbanmoi").Value,
-                                                       .oldsoundver = updater.Element("version").Element("Data1").Value,
-                                                       .oldgfxver = updater.Element("version").Element("Data2").Value}
-            Dim SoundResult = querySound(0)
-            Dim Soundoldresult = querySoundold(0)
-            corever.Text = "Phiên bản mới: " & SoundResult.soundver
-            yourcorever.Text = "Phiên bản hiện tại: " & Soundoldresult.oldsoundver
-            If SoundResult.soundver = Soundoldresult.oldsoundver Then
+            Dim oldVersions = From updater In oldLog.Descendants
+                                       Select New With {.Phienbanmoi = updater.Element("version").Element("Phienbanmoi").Value,
+                                                       .Data1 = updater.Element("version").Element("Data1").Value,
+                                                       .Data2 = updater.Element("version").Element("Data2").Value}
+            Dim newVersion = newVersions(0)
+            Dim oldVersion = oldVersions(0)
+            corever.Text = "Phiên bản mới: " & newVersion.Data1
+            yourcorever.Text = "Phiên bản hiện tại: " & oldVersion.Data1
+            If newVersion.Data1 = oldVersion.Data1 Then
                 corecompare.Text = "Không có phiên bản mới. Bạn không cần phải cập nhật!"
                 BtCapnhat.Visible = False
                 BtThoat.Enabled = True

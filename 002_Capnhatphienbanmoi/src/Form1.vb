@@ -49,15 +49,15 @@ Public Class Form1
     Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Try
-            Dim xmlDoc1 As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml"))
-            Dim xmlDoc As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Log.xml"))
-            Dim versions1 = From updater In xmlDoc1.Descendants() Select corever = updater.Element("version").Element("Phienbanmoi").Value, soundver = updater.Element("version").Element("Data1").Value, gfxver = updater.Element("version").Element("Data2").Value
-            Dim versions2 = From updater In xmlDoc.Descendants() Select oldcorever = updater.Element("version").Element("Phienbanmoi").Value, oldsoundver = updater.Element("version").Element("Data1").Value, oldgfxver = updater.Element("version").Element("Data2").Value
-            Dim newVersion = versions1(0)
-            Dim oldVersion = versions2(0)
-            corever.Text = "Phiên bản mới: " + newVersion.corever
-            yourcorever.Text = "Phiên bản hiện tại: " + oldVersion.oldcorever
-            If (newVersion.corever = oldVersion.oldcorever) Then
+            Dim newLog As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml"))
+            Dim oldLog As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Log.xml"))
+            Dim newVersions = From updater In newLog.Descendants() Select Phienbanmoi = updater.Element("version").Element("Phienbanmoi").Value, Data1 = updater.Element("version").Element("Data1").Value, Data2 = updater.Element("version").Element("Data2").Value
+            Dim oldVersions = From updater In oldLog.Descendants() Select Phienbanmoi = updater.Element("version").Element("Phienbanmoi").Value, Data1 = updater.Element("version").Element("Data1").Value, Data2 = updater.Element("version").Element("Data2").Value
+            Dim newVersion = newVersions(0)
+            Dim oldVersion = oldVersions(0)
+            corever.Text = "Phiên bản mới: " + newVersion.Phienbanmoi
+            yourcorever.Text = "Phiên bản hiện tại: " + oldVersion.Phienbanmoi
+            If newVersion.Phienbanmoi = oldVersion.Phienbanmoi Then
                 Kt_update = False
                 corecompare.Text = "Cập nhật phần mềm Sao lưu HD không có phiên bản mới!"
                 Application.Exit()
