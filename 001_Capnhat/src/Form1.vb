@@ -14,8 +14,8 @@ Imports System.Net.Sockets.TcpClient
 Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim listProcesses_sound() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("irsetup")
-        For Each p As Process In listProcesses_sound
+        Dim listProcesses_irsetup() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("irsetup")
+        For Each p As Process In listProcesses_irsetup
             p.Kill()
             p.WaitForExit()
         Next
@@ -25,12 +25,12 @@ Public Class Form1
             p.WaitForExit()
         Next
         If CheckInternetConnection() = True Then
-            Dim myWebClientCore As New WebClient
-            Dim myUriCore As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Log1.xml")
-            Dim myFilePathCore As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
-            AddHandler myWebClientCore.DownloadProgressChanged, AddressOf DownloadProgressCallback
-            AddHandler myWebClientCore.DownloadFileCompleted, AddressOf DownloadFileCallBack2
-            myWebClientCore.DownloadFileAsync(myUriCore, myFilePathCore)
+            Dim myWebClientLog1 As New WebClient
+            Dim myUriLog1 As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Log1.xml")
+            Dim myFilePathLog1 As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
+            AddHandler myWebClientLog1.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler myWebClientLog1.DownloadFileCompleted, AddressOf DownloadFileCallBack2
+            myWebClientLog1.DownloadFileAsync(myUriLog1, myFilePathLog1)
         Else
             MessageBox.Show("Không kết nối được máy chủ. Không cập nhật được, hãy liên hệ 0900.123.456 để được trợ giúp!", "Lỗi cập nhật", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Application.Exit()
@@ -93,12 +93,12 @@ Public Class Form1
 
     Sub CoreDownload()
         Try
-            Dim myWebClientsound As New WebClient
-            Dim myUrisound As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Data1.zip")
-            Dim myFilePathsound As String = Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip")
-            AddHandler myWebClientsound.DownloadProgressChanged, AddressOf DownloadProgressCallback
-            AddHandler myWebClientsound.DownloadFileCompleted, AddressOf DownloadFileUnzip
-            myWebClientsound.DownloadFileAsync(myUrisound, myFilePathsound)
+            Dim myWebClientData1 As New WebClient
+            Dim myUriData1 As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Data1.zip")
+            Dim myFilePathData1 As String = Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip")
+            AddHandler myWebClientData1.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler myWebClientData1.DownloadFileCompleted, AddressOf DownloadFileUnzip
+            myWebClientData1.DownloadFileAsync(myUriData1, myFilePathData1)
         Catch
             Process.Start(Path.Combine(My.Settings.Thumuc, "Capnhatphienbanmoi.exe"))
             Application.Exit()
