@@ -29,7 +29,7 @@ Public Class Form1
             Dim myUriLog1 As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Log1.xml")
             Dim myFilePathLog1 As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
             AddHandler myWebClientLog1.DownloadProgressChanged, AddressOf DownloadProgressCallback
-            AddHandler myWebClientLog1.DownloadFileCompleted, AddressOf DownloadFileCallBack2
+            AddHandler myWebClientLog1.DownloadFileCompleted, AddressOf DownloadFileCallBack
             myWebClientLog1.DownloadFileAsync(myUriLog1, myFilePathLog1)
         Else
             MessageBox.Show("Không kết nối được máy chủ. Không cập nhật được, hãy liên hệ 0900.123.456 để được trợ giúp!", "Lỗi cập nhật", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -58,7 +58,7 @@ Public Class Form1
         lbxStatus.Text = e.ProgressPercentage.ToString + "%"
     End Sub
 
-    Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+    Private Sub DownloadFileCallBack(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Try
             Dim newLog As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml"))

@@ -19,7 +19,7 @@ Public Class Form1
             Dim uri As New Uri("http://" & My.Settings.Maychu & "/SaoluuHD/Update/Log.xml")
             Dim output As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml")
             AddHandler wc.DownloadProgressChanged, AddressOf DownloadProgressCallback
-            AddHandler wc.DownloadFileCompleted, AddressOf DownloadFileCallBack2
+            AddHandler wc.DownloadFileCompleted, AddressOf DownloadFileCallBack
             wc.DownloadFileAsync(uri, output)
         Else
             MessageBox.Show("Không kết nối được máy chủ. Không cập nhật được, hãy liên hệ 0900.000.000 để được trợ giúp!", "Lỗi cập nhật", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -46,7 +46,7 @@ Public Class Form1
         pbrDownload.Value = e.ProgressPercentage
         lbxStatus.Text = e.ProgressPercentage.ToString() + "%"
     End Sub
-    Private Sub DownloadFileCallBack2(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
+    Private Sub DownloadFileCallBack(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
         pbrDownload.Maximum = 100
         Try
             Dim newLog As XDocument = XDocument.Load(Path.Combine(My.Settings.Thumuc, "Temp", "Log.xml"))
