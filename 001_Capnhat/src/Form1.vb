@@ -121,9 +121,7 @@ Public Class Form1
                 fz.ExtractZip(Path.Combine(My.Settings.Thumuc, "Temp", "Data1.zip"), My.Settings.Thumuc, "")
                 Dim srcFile As String = Path.Combine(My.Settings.Thumuc, "Temp", "Log1.xml")
                 Dim destFile As String = Path.Combine(My.Settings.Thumuc, "Log1.xml")
-                Dim doesExist As Boolean
-                doesExist = File.Exists(srcFile)
-                If doesExist = True Then
+                If File.Exists(srcFile) = True Then
                     File.Delete("Log1.xml")
                     File.Copy(srcFile, destFile, True)
                 End If

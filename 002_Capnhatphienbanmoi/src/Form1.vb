@@ -29,7 +29,7 @@ Public Class Form1
     Public Shared Function CheckInternetConnection() As Boolean
         Try
             Dim myPing As New Ping()
-            Dim host As [String] = My.Settings.Maychu
+            Dim host As String = My.Settings.Maychu
             Dim buffer As Byte() = New Byte(31) {}
             Dim timeout As Integer = 5000
             Dim pingOptions As New PingOptions()
