@@ -13,7 +13,7 @@ case "${1:-}" in
   *) echo "usage: $0 Capnhat|Capnhatphienbanmoi" >&2; exit 2 ;;
 esac
 mkdir -p "${WORK:=work}" && work=$(cd "$WORK" && pwd)
-dotnet build -v q --nologo 001_Capnhat/src >/dev/null && dotnet build -v q --nologo 002_Capnhatphienbanmoi/src >/dev/null
+dotnet build -v q --nologo Capnhat/src >/dev/null && dotnet build -v q --nologo Capnhatphienbanmoi/src >/dev/null
 . stubs/lay-out.sh
 product_folder "$work"
 # Capnhat runs first in the product and brings Data1 up to date before it hands over: without it,

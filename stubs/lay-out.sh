@@ -9,8 +9,8 @@
 # Each copy that runs gets Maychu = $MAYCHU (default localhost) and Thumuc = WORK/NEN_HD in its .exe.config.
 # Source it, or run it as: stubs/lay-out.sh product_folder|server_files WORK
 top=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
-bin1=$top/001_Capnhat/src/bin/Debug/net48
-bin2=$top/002_Capnhatphienbanmoi/src/bin/Debug/net48
+bin1=$top/Capnhat/src/bin/Debug/net48
+bin2=$top/Capnhatphienbanmoi/src/bin/Debug/net48
 
 configure() { # FILE.exe.config WORK
   sed -i -e "/name=\"Maychu\"/{n;s|<value>.*</value>|<value>${MAYCHU:-localhost}</value>|}" \
