@@ -9,8 +9,8 @@
 # Each copy that runs gets Maychu = $MAYCHU (default localhost) and Thumuc = WORK/NEN_HD in its .exe.config.
 # Source it, or run it as: stubs/lay-out.sh product_folder|server_files WORK
 top=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
-bin1=$top/Capnhat/src/bin/Debug/net48
-bin2=$top/Capnhatphienbanmoi/src/bin/Debug/net48
+capnhat_bin=$top/Capnhat/src/bin/Debug/net48
+capnhatphienbanmoi_bin=$top/Capnhatphienbanmoi/src/bin/Debug/net48
 
 configure() { # FILE.exe.config WORK
   sed -i -e "/name=\"Maychu\"/{n;s|<value>.*</value>|<value>${MAYCHU:-localhost}</value>|}" \
@@ -24,8 +24,8 @@ version() { # FILE PHIENBANMOI DATA1 DATA2
 product_folder() { # WORK
   rm -rf "$1/NEN_HD" "$1/Capnhat"
   mkdir -p "$1/NEN_HD/Temp" "$1/Capnhat"
-  cp "$bin2"/* "$1/NEN_HD/" && configure "$1/NEN_HD/Capnhatphienbanmoi.exe.config" "$1"
-  cp "$bin1"/* "$1/Capnhat/" && configure "$1/Capnhat/Capnhat.exe.config" "$1"
+  cp "$capnhatphienbanmoi_bin"/* "$1/NEN_HD/" && configure "$1/NEN_HD/Capnhatphienbanmoi.exe.config" "$1"
+  cp "$capnhat_bin"/* "$1/Capnhat/" && configure "$1/Capnhat/Capnhat.exe.config" "$1"
   version "$1/NEN_HD/Log1.xml" 1.0 1.0 1.0
   version "$1/NEN_HD/Log.xml" 1.0 1.0 1.0
 }
@@ -35,10 +35,10 @@ server_files() { # WORK
   rm -rf "$1/server" && mkdir -p "$up" "$zips/Data1" "$zips/Phienbanmoi"
   version "$up/Log1.xml" 2.0 2.0 2.0
   version "$up/Log.xml" 2.0 2.0 2.0
-  cp "$bin2"/*.exe "$bin2"/*.dll "$bin2"/*.config "$zips/Data1/"
+  cp "$capnhatphienbanmoi_bin"/*.exe "$capnhatphienbanmoi_bin"/*.dll "$capnhatphienbanmoi_bin"/*.config "$zips/Data1/"
   configure "$zips/Data1/Capnhatphienbanmoi.exe.config" "$1"
-  cp "$bin1/Capnhat.exe" "$zips/Phienbanmoi/Update.exe"
-  cp "$bin1/Capnhat.exe.config" "$zips/Phienbanmoi/Update.exe.config"
+  cp "$capnhat_bin/Capnhat.exe" "$zips/Phienbanmoi/Update.exe"
+  cp "$capnhat_bin/Capnhat.exe.config" "$zips/Phienbanmoi/Update.exe.config"
   configure "$zips/Phienbanmoi/Update.exe.config" "$1"
   (cd "$zips/Data1" && python3 -m zipfile -c "$up/Data1.zip" *)
   (cd "$zips/Phienbanmoi" && python3 -m zipfile -c "$up/Phienbanmoi.zip" *)
